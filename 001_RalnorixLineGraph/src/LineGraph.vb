@@ -1328,27 +1328,7 @@ Imports System.IO
             mImageOrigin.X = CType(LabelSize.Height + 6, Integer)
         Else
             stepsize = (mHigherYBound - mLowerYBound)
-            Dim digits As Integer
-            ' Decimal places for Y labels come from the Y range: none above 1000, one above 10,
-            ' two above 1, down to six above 0.0001. Smaller ranges are not rounded. A range of 0
-            ' to 50 gives one decimal.
-            If stepsize > 10 ^ 3 Then
-                digits = 0
-            ElseIf stepsize > 10 ^ 1 Then
-                digits = 1
-            ElseIf stepsize > 10 ^ 0 Then
-                digits = 2
-            ElseIf stepsize > 10 ^ -1 Then
-                digits = 3
-            ElseIf stepsize > 10 ^ -2 Then
-                digits = 4
-            ElseIf stepsize > 10 ^ -3 Then
-                digits = 5
-            ElseIf stepsize > 10 ^ -4 Then
-                digits = 6
-            Else
-                digits = 999
-            End If
+            Dim digits As Integer = YAxisLabelDigits(stepsize)
             For i = 1 To mMajorTicksYAxis
                 t = mLowerYBound + (mHigherYBound - mLowerYBound) / (mMajorTicksYAxis - 1) * i
                 If digits <> 999 Then

@@ -71,13 +71,13 @@ Public Class WebForm1
         If Me.CheckBoxLine.Checked Then
             LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.Line
         Else
-            LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.Point
+            LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.ScatterPlot
         End If
 
         If Me.CheckBoxPNG.Checked Then
             LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.PNG
         Else
-            LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.JPEG
+            LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.GIF
         End If
 
 
@@ -248,13 +248,13 @@ Public Class WebForm1
         If Me.CheckBoxLine.Checked Then
             LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.Line
         Else
-            LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.Point
+            LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.ScatterPlot
         End If
 
         If Me.CheckBoxPNG.Checked Then
             LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.PNG
         Else
-            LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.JPEG
+            LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.GIF
         End If
 
 

@@ -118,12 +118,12 @@ public class WebForm1 : System.Web.UI.Page
 		if(CheckBoxLine.Checked)
 			LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.Line;
 		else
-			LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.Bar;
+			LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.ScatterPlot;
 
 		if(CheckBoxPNG.Checked)
 			LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.PNG;
 		else
-			LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.JPG;
+			LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.GIF;
 		
 		LineGraph1.UseBoxAxis = CheckBoxBox.Checked;
 
@@ -273,12 +273,12 @@ public class WebForm1 : System.Web.UI.Page
 		if(CheckBoxLine.Checked)
 			LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.Line;
 		else
-			LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.Bar;
+			LineGraph1.GraphType = Ralnorix.LineGraph.LineGraph.GraphTypes.ScatterPlot;
 
 		if(CheckBoxPNG.Checked)
 			LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.PNG;
 		else
-			LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.JPG;
+			LineGraph1.ImageFormat = Ralnorix.LineGraph.LineGraph.ImageFormats.GIF;
 		
 		LineGraph1.UseBoxAxis = CheckBoxBox.Checked;
 
