@@ -1,5 +1,3 @@
-Imports Ralnorix.LineGraph
-
 ''' <summary>
 ''' The control as the sample sites use it, with the licence stand-in, which always refuses.
 ''' </summary>
