@@ -20,7 +20,7 @@ hidden() { # field name, page -> value
 }
 
 for i in $(seq 1 120); do
-    curl -s -o /dev/null -m 5 "$BASE/vb/WebForm1.aspx" && break
+    [ "$(curl -s -o /dev/null -m 5 -w '%{http_code}' "$BASE/vb/WebForm1.aspx")" = 200 ] && break
     kill -0 $START_PID 2>/dev/null || break
     sleep 2
 done

@@ -600,7 +600,8 @@ Imports System.IO
         Sets(mNumSets).PointStyle = DefaultPointStyles(mNumSets Mod mNumberPossiblePointStyles)
 
         Dim dblDump As Double
-        If mUsesDateXAxis = TriState.UseDefault Then
+        ' A table with no rows leaves the axis type undecided for the next set.
+        If mUsesDateXAxis = TriState.UseDefault And mDataSource.Tables(mDataMember).Rows.Count > 0 Then
             'check to see if we are trying to set date or numeric x values.
             Try
                 dblDump = Convert.ToDouble(mDataSource.Tables(mDataMember).Rows(0)(XAxisColumn))
@@ -983,8 +984,10 @@ Imports System.IO
                     mWorkingImage.Save(filename, Imaging.ImageFormat.Png)
             End Select
         Catch ex As Exception
-            ' Any save failure, such as a missing folder or no write permission, is rethrown with
-            ' the original as InnerException.
+            ' Any save failure, such as a missing folder or no write permission, releases the
+            ' image and is rethrown with the original as InnerException.
+            mWorkingImage.Dispose()
+            g.Dispose()
             Throw New Exception("[trying to write image file]", ex)
         End Try
 
@@ -1266,8 +1269,9 @@ Imports System.IO
     ''' <summary>
     ''' Resets properties and clears point data, but the reset values differ from the field start
     ''' values. Bounds become 0 to 100 rather than the extremes, and minor ticks become 8 rather
-    ''' than 1. With auto sizing on, later points widen the 0 to 100 range instead of replacing it.
-    ''' The axis type chosen earlier, the caption font and the caption colour are kept.
+    ''' than 1. With auto sizing on, later numeric points widen the 0 to 100 range instead of
+    ''' replacing it. The axis type is chosen again by the next set; the caption font and the
+    ''' caption colour are kept.
     ''' </summary>
     Public Sub Release()
         'Reset the object to its default.
@@ -1276,6 +1280,7 @@ Imports System.IO
             Sets(SetNum).Points = Nothing
         Next
         mNumSets = 0
+        mUsesDateXAxis = TriState.UseDefault
         mImageWidth = 0
         mImageHeight = 0
         mXAxisCaption = ""
@@ -1329,7 +1334,7 @@ Imports System.IO
         Else
             stepsize = (mHigherYBound - mLowerYBound)
             Dim digits As Integer = YAxisLabelDigits(stepsize)
-            For i = 1 To mMajorTicksYAxis
+            For i = 0 To mMajorTicksYAxis - 1
                 t = mLowerYBound + (mHigherYBound - mLowerYBound) / (mMajorTicksYAxis - 1) * i
                 If digits <> 999 Then
                     t = Math.Round(t, digits)
@@ -1404,7 +1409,8 @@ Imports System.IO
         For i = 0 To mNumSets - 1
             ' Empty, the default of a new SetType, passes this test but matches no case in
             ' AddPoint, so nothing is drawn for it either.
-            If Sets(i).PointStyle <> PointStyles.None Then
+            ' A set that got no points draws nothing.
+            If Sets(i).PointStyle <> PointStyles.None And Sets(i).Points IsNot Nothing Then
                 For j = 0 To Sets(i).Points.GetLength(0) - 1
                     ' The overload is chosen by the axis type, not by each point's ValueIsDate;
                     ' date points carry Value.X = 0.
@@ -1437,6 +1443,7 @@ Imports System.IO
             ' Reset for each set, so a set's first point starts a new line instead of joining the
             ' previous set's last point.
             mFirstLine = True
+            If Sets(i).Points Is Nothing Then Continue For
             For j = 0 To Sets(i).Points.GetLength(0) - 1
                 If mUsesDateXAxis = TriState.True Then
                     AddPointConnecting(Sets(i).Points(j).ValueDate, Sets(i).Points(j).Value.Y, Sets(i))
@@ -1476,11 +1483,15 @@ Imports System.IO
         StringGraphics = Graphics.FromImage(StringImage)
         ' A new Bitmap starts fully transparent, so only the glyphs cover the chart when it is
         ' pasted.
-        StringGraphics.DrawString(drawstring, drawfont, New SolidBrush(mCaptionColor), 0, 0)
+        Dim CaptionBrush As New SolidBrush(mCaptionColor)
+        StringGraphics.DrawString(drawstring, drawfont, CaptionBrush, 0, 0)
+        CaptionBrush.Dispose()
+        StringGraphics.Dispose()
         ' Rotation swaps width and height: the image becomes StringSize.Height wide and
         ' StringSize.Width tall.
         StringImage.RotateFlip(RotateFlipType.Rotate270FlipNone)
         drawGraphics.DrawImage(StringImage, drawX, drawY)
+        StringImage.Dispose()
     End Sub
     ''' <summary>
     ''' Draws one marker at a numeric point. Marker half-size is 2, 3 or 4 pixels for Small, Medium
@@ -1634,7 +1645,8 @@ Imports System.IO
         Else
             'Add the line.
             Dim LineColorBrush As Pen = New Pen(PointLine.LineColor, 1)
-            g.DrawLine(New Pen(PointLine.LineColor, 1), mPrevPoint.X, mImageHeight - mPrevPoint.Y, PointXAxis, mImageHeight - PointYAxis)
+            g.DrawLine(LineColorBrush, mPrevPoint.X, mImageHeight - mPrevPoint.Y, PointXAxis, mImageHeight - PointYAxis)
+            LineColorBrush.Dispose()
             mPrevPoint.X = PointXAxis
             mPrevPoint.Y = PointYAxis
         End If
@@ -1777,7 +1789,8 @@ Imports System.IO
         Else
             'Add the line.
             Dim LineColorBrush As Pen = New Pen(PointLine.LineColor, 1)
-            g.DrawLine(New Pen(PointLine.LineColor, 1), mPrevPoint.X, mImageHeight - mPrevPoint.Y, PointXAxis, mImageHeight - PointYAxis)
+            g.DrawLine(LineColorBrush, mPrevPoint.X, mImageHeight - mPrevPoint.Y, PointXAxis, mImageHeight - PointYAxis)
+            LineColorBrush.Dispose()
             mPrevPoint.X = PointXAxis
             mPrevPoint.Y = PointYAxis
         End If
@@ -2083,12 +2096,13 @@ Imports System.IO
     ''' <summary>
     ''' Orders a set's points by X, or by ticks for dates, using Array.Sort with a key array.
     ''' SortSet is a copy of the structure, but its Points array is shared with Sets, so the sort is
-    ''' seen by the caller. Array.Sort is unstable, so points with equal X may change order. Points
-    ''' must not be Nothing.
+    ''' seen by the caller. Array.Sort is unstable, so points with equal X may change order. A set
+    ''' that got no points, such as a date set of strings or an empty table, is left as it is.
     ''' </summary>
     Private Sub Sort(ByVal SortSet As SetType)
         'Sort the points simply by the XAxis
         Dim i, NumPoints As Integer
+        If SortSet.Points Is Nothing Then Exit Sub
         If mUsesDateXAxis = TriState.True Then
             Dim XAxis(0) As Long
             ReDim XAxis(SortSet.Points.Length - 1)

@@ -23,6 +23,11 @@ Public Class ReturnImage
         GraphName = Request("Name").ToString
 
         Response.ClearContent()
+        ' No graph in the session, as after it expired: the image is not found
+        If Session(GraphName) Is Nothing Then
+            Response.StatusCode = 404
+            Return
+        End If
         Response.ContentType = Session(GraphName & "Type").ToString
         Response.BinaryWrite(Session(GraphName))
 

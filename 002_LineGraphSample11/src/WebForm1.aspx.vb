@@ -48,12 +48,14 @@ Public Class WebForm1
 
         Try
             LineGraph1.BackColor = System.Drawing.Color.FromName(Me.TextBackColor.Text)
+            If Not LineGraph1.BackColor.IsKnownColor Then LineGraph1.BackColor = System.Drawing.Color.White
         Catch
             LineGraph1.BackColor = System.Drawing.Color.White
         End Try
 
         Try
             LineGraph1.ForeColor = System.Drawing.Color.FromName(Me.TextGraphColor.Text)
+            If Not LineGraph1.ForeColor.IsKnownColor Then LineGraph1.ForeColor = System.Drawing.Color.White
         Catch
             LineGraph1.ForeColor = System.Drawing.Color.White
         End Try
@@ -172,11 +174,11 @@ Public Class WebForm1
 
                     Case 2      '   Month
 
-                        PointSetX.Add(New DateTime(2003, rng.Next(1, 12), 1))
+                        PointSetX.Add(New DateTime(2003, rng.Next(1, 13), 1))
 
                     Case 3      '   Time
 
-                        PointSetX.Add(New DateTime(2003, 1, 1, rng.Next(0, 23), rng.Next(0, 59), 0))
+                        PointSetX.Add(New DateTime(2003, 1, 1, rng.Next(0, 24), rng.Next(0, 60), 0))
 
                 End Select
 
@@ -225,12 +227,14 @@ Public Class WebForm1
 
         Try
             LineGraph1.BackColor = System.Drawing.Color.FromName(Me.TextBackColor.Text)
+            If Not LineGraph1.BackColor.IsKnownColor Then LineGraph1.BackColor = System.Drawing.Color.White
         Catch
             LineGraph1.BackColor = System.Drawing.Color.White
         End Try
 
         Try
             LineGraph1.ForeColor = System.Drawing.Color.FromName(Me.TextGraphColor.Text)
+            If Not LineGraph1.ForeColor.IsKnownColor Then LineGraph1.ForeColor = System.Drawing.Color.White
         Catch
             LineGraph1.ForeColor = System.Drawing.Color.White
         End Try

@@ -17,6 +17,13 @@ public class ReturnImage : System.Web.UI.Page
 		string strName = Request["Name"].ToString();
 
 		Response.ClearContent();
+
+		//No graph in the session, as after it expired: the image is not found
+		if(Session[strName] == null)
+		{
+			Response.StatusCode = 404;
+			return;
+		}
 		
 		Response.ContentType = (string) Session[strName + "Type"];
 		

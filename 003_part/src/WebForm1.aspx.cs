@@ -93,6 +93,8 @@ public class WebForm1 : System.Web.UI.Page
 		try 
 		{
 			LineGraph1.BackColor = System.Drawing.Color.FromName(TextBackColor.Text);
+			if(!LineGraph1.BackColor.IsKnownColor)
+				LineGraph1.BackColor = System.Drawing.Color.White;
 		}
 		catch 
 		{
@@ -102,6 +104,8 @@ public class WebForm1 : System.Web.UI.Page
 		try 
 		{
 			LineGraph1.ForeColor = System.Drawing.Color.FromName(TextGraphColor.Text);
+			if(!LineGraph1.ForeColor.IsKnownColor)
+				LineGraph1.ForeColor = System.Drawing.Color.White;
 		}
 		catch 
 		{
@@ -208,11 +212,11 @@ public class WebForm1 : System.Web.UI.Page
 						break;
 					case 2:
 						//Date showing month
-						arrX.Add(new DateTime(2003, r.Next(1,12), 1));
+						arrX.Add(new DateTime(2003, r.Next(1,13), 1));
 						break;
 					case 3:
 						//Time
-						arrX.Add(new DateTime(2003, 1, 1, r.Next(0, 23), r.Next(0, 59), 0));
+						arrX.Add(new DateTime(2003, 1, 1, r.Next(0, 24), r.Next(0, 60), 0));
 						break;
 				}
 
@@ -248,6 +252,8 @@ public class WebForm1 : System.Web.UI.Page
 		try 
 		{
 			LineGraph1.BackColor = System.Drawing.Color.FromName(TextBackColor.Text);
+			if(!LineGraph1.BackColor.IsKnownColor)
+				LineGraph1.BackColor = System.Drawing.Color.White;
 		}
 		catch 
 		{
@@ -257,6 +263,8 @@ public class WebForm1 : System.Web.UI.Page
 		try 
 		{
 			LineGraph1.ForeColor = System.Drawing.Color.FromName(TextGraphColor.Text);
+			if(!LineGraph1.ForeColor.IsKnownColor)
+				LineGraph1.ForeColor = System.Drawing.Color.White;
 		}
 		catch 
 		{

@@ -48,6 +48,12 @@ Public Class LineGraphTests
         Assert.True(Graph.UsesDateXAxis)
         Assert.Equal(CObj(#1/1/2001#), Graph.LowerXBound)
         Assert.Equal(CObj(#5/1/2003#), Graph.HigherXBound)
+
+        ' Strings are skipped on a date axis, so this set gets no points
+        Graph.AddPointSet(Numbers("2002-01-01"), Numbers(3))
+        Assert.Equal(2, Graph.NumSets)
+        Assert.Null(Graph.Sets(1).Points)
+        Assert.Equal(CObj(#5/1/2003#), Graph.HigherXBound)
     End Sub
 
     <Fact>
@@ -82,6 +88,14 @@ Public Class LineGraphTests
         Assert.True(Graph.UsesDateXAxis)
         Assert.Equal(CObj(#2/15/2000#), Graph.LowerXBound)
         Assert.Equal(CObj(#9/14/2004#), Graph.HigherXBound)
+
+        ' An empty table adds an empty set and leaves the axis type to the next bind
+        Graph = Bind(SampleData().Clone(), "X")
+        Assert.False(Graph.UsesDateXAxis)
+        Graph.DataSource = SampleData()
+        Graph.DataBind()
+        Assert.False(Graph.UsesDateXAxis)
+        Assert.Equal(12, Graph.Sets(1).Points.Length)
     End Sub
 
     <Fact>
@@ -121,6 +135,14 @@ Public Class LineGraphTests
         Assert.Equal({0.0, 100.0}, {Graph.LowerYBound, Graph.HigherYBound})
         Assert.Equal(8, Graph.MinorTicksXAxis)
         Assert.Equal(LineGraph.GraphTypes.Line, Graph.GraphType)
+
+        ' Dates can be added again after a date graph is released
+        Graph.AddPointSet(Numbers(#1/1/2001#, #1/1/2002#), Numbers(1, 2))
+        Graph.Release()
+        Graph.AddPointSet(Numbers(#5/1/2003#, #1/1/2003#), Numbers(3, 4))
+        Assert.True(Graph.UsesDateXAxis)
+        Assert.Equal(CObj(#1/1/2003#), Graph.LowerXBound)
+        Assert.Equal(CObj(#5/1/2003#), Graph.HigherXBound)
     End Sub
 
     <Fact>
