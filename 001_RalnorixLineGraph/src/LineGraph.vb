@@ -75,7 +75,7 @@ Imports System.IO
     Private mImageWidthAfterOrigin As Integer
     Private mImageXAxisPoint As Point
     Private mYAxisLabel As Point
-    Private mXAxisLabel As Point
+    Private mTitleLabel As Point
     Private mFontPixelSize As Integer
     ''' <summary>
     ''' True until AddPointConnecting has seen the first point of the current set.
@@ -931,7 +931,7 @@ Imports System.IO
         ' DiscoverImageBounds must run first. It sets mImageOrigin, the plot width and height, and
         ' the caption positions used by every drawing call after it.
         PositionMajorAxis()
-        g.DrawString(mTitleCaption, mCaptionFont, New SolidBrush(mCaptionColor), mXAxisLabel.X, mXAxisLabel.Y)
+        g.DrawString(mTitleCaption, mCaptionFont, New SolidBrush(mCaptionColor), mTitleLabel.X, mTitleLabel.Y)
         g.DrawString(mXAxisCaption, mCaptionFont, New SolidBrush(mCaptionColor), mImageXAxisPoint.X, mImageXAxisPoint.Y)
         DrawStringRotate(mYAxisCaption, g, mCaptionFont, mYAxisLabel.X, mYAxisLabel.Y)
 
@@ -1081,7 +1081,7 @@ Imports System.IO
         'captions that go there without rotating.
         DiscoverImageBounds()
         PositionMajorAxis()
-        g.DrawString(mTitleCaption, mCaptionFont, New SolidBrush(mCaptionColor), mXAxisLabel.X, mXAxisLabel.Y)
+        g.DrawString(mTitleCaption, mCaptionFont, New SolidBrush(mCaptionColor), mTitleLabel.X, mTitleLabel.Y)
         g.DrawString(mXAxisCaption, mCaptionFont, New SolidBrush(mCaptionColor), mImageXAxisPoint.X, mImageXAxisPoint.Y)
         DrawStringRotate(mYAxisCaption, g, mCaptionFont, mYAxisLabel.X, mYAxisLabel.Y)
 
@@ -1227,7 +1227,7 @@ Imports System.IO
         'captions that go there without rotating.
         DiscoverImageBounds()
         PositionMajorAxis()
-        g.DrawString(mTitleCaption, mCaptionFont, New SolidBrush(mCaptionColor), mXAxisLabel.X, mXAxisLabel.Y)
+        g.DrawString(mTitleCaption, mCaptionFont, New SolidBrush(mCaptionColor), mTitleLabel.X, mTitleLabel.Y)
         g.DrawString(mXAxisCaption, mCaptionFont, New SolidBrush(mCaptionColor), mImageXAxisPoint.X, mImageXAxisPoint.Y)
         DrawStringRotate(mYAxisCaption, g, mCaptionFont, mYAxisLabel.X, mYAxisLabel.Y)
 
@@ -1352,8 +1352,8 @@ Imports System.IO
 
 
         TitleSize = g.MeasureString(mTitleCaption, mCaptionFont).ToSize
-        mXAxisLabel.X = xyBuffer
-        mXAxisLabel.Y = 2
+        mTitleLabel.X = xyBuffer
+        mTitleLabel.Y = 2
         'Label is rotated so height and width switched
         LabelSize = g.MeasureString(mYAxisCaption, mCaptionFont).ToSize
         mYAxisLabel.X = 1
@@ -1800,14 +1800,14 @@ Imports System.IO
     ''' MajorTicksXAxis over the X bounds, at row origin + 2 * MaxLabelHeight. It tries up to three
     ''' layouts and uses the first where neighbouring labels do not overlap.
     ''' </summary>
-    Private Sub DrawYAxisLabels(ByVal MaxLabelHeight As Integer)
+    Private Sub DrawXAxisLabelsNumeric(ByVal MaxLabelHeight As Integer)
         'Get our ticks done on the numeric X axis
         Dim i, j As Integer
         Dim RectOverlap As Boolean = False
-        Dim PointYAxis As New Point
+        Dim PointXAxis As New Point
         Dim AxisStep, TickStep As Double
         Dim LabelRect, BoundsRect As New Rectangle
-        Dim BlackBrush As SolidBrush = New SolidBrush(mAxisColor)
+        Dim LabelBrush As SolidBrush = New SolidBrush(mAxisColor)
         Dim LabelSize As SizeF
         Dim MaxLimit As Double = Convert.ToDouble(mHigherXBound)
         Dim MinLimit As Double = Convert.ToDouble(mLowerXBound)
@@ -1815,7 +1815,7 @@ Imports System.IO
             Exit Sub
         Else
             'Step down if our labels are too big to fit on the plot area
-            PointYAxis.Y = CType(mImageOrigin.Y + MaxLabelHeight * 2, Integer)
+            PointXAxis.Y = CType(mImageOrigin.Y + MaxLabelHeight * 2, Integer)
 
             AxisStep = MaxLimit - MinLimit
             Dim digits As Integer
@@ -1837,20 +1837,20 @@ Imports System.IO
             ' A range of 0 to 90 with 4 ticks gives labels every 30 and a pixel step of 308 / 3 =
             ' 102.67.
             TickStep = AxisStep / (mMajorTicksXAxis - 1)
-            Dim xkick As Double = mImageWidthAfterOrigin / (mMajorTicksXAxis - 1)
+            Dim XTickSpacing As Double = mImageWidthAfterOrigin / (mMajorTicksXAxis - 1)
 
             For i = 0 To mMajorTicksXAxis - 1
-                Dim XTick As Integer = CType(mImageOrigin.X + (xkick * (i)), Integer)
-                Dim YTick As Double = (MinLimit + (TickStep * i))
-                LabelSize = g.MeasureString(Math.Round(YTick, digits).ToString, mLabelFont)
+                Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (i)), Integer)
+                Dim TickValue As Double = (MinLimit + (TickStep * i))
+                LabelSize = g.MeasureString(Math.Round(TickValue, digits).ToString, mLabelFont)
                 Dim AxisLabelSize As Size = LabelSize.ToSize
-                PointYAxis.X = CType(XTick - AxisLabelSize.Width / 2, Integer)
+                PointXAxis.X = CType(XTick - AxisLabelSize.Width / 2, Integer)
                 If i = 0 Then
-                    BoundsRect = New Rectangle(PointYAxis.X, PointYAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
+                    BoundsRect = New Rectangle(PointXAxis.X, PointXAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
                 Else
                     'Check to see if we will bang into each other
                     LabelRect = BoundsRect
-                    BoundsRect = New Rectangle(PointYAxis.X, PointYAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
+                    BoundsRect = New Rectangle(PointXAxis.X, PointXAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
                     ' Only neighbouring labels are compared; labels run left to right, so any
                     ' overlap shows up between neighbours.
                     RectOverlap = BoundsRect.IntersectsWith(LabelRect)
@@ -1861,11 +1861,11 @@ Imports System.IO
             If Not RectOverlap Then
                 'If we can show all our labels, do so now, then exit
                 For i = 0 To mMajorTicksXAxis - 1
-                    Dim XTick As Integer = CType(mImageOrigin.X + (xkick * (i)), Integer)
-                    Dim YTick As Double = (MinLimit + (TickStep * i))
-                    LabelSize = g.MeasureString(Math.Round(YTick, digits).ToString, mLabelFont)
+                    Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (i)), Integer)
+                    Dim TickValue As Double = (MinLimit + (TickStep * i))
+                    LabelSize = g.MeasureString(Math.Round(TickValue, digits).ToString, mLabelFont)
                     Dim AxisLabelSize As Size = LabelSize.ToSize
-                    g.DrawString(((Math.Round(YTick, digits)).ToString), mLabelFont, BlackBrush, CType(XTick - AxisLabelSize.Width / 2, Single), CType(PointYAxis.Y, Single))
+                    g.DrawString(((Math.Round(TickValue, digits)).ToString), mLabelFont, LabelBrush, CType(XTick - AxisLabelSize.Width / 2, Single), CType(PointXAxis.Y, Single))
                 Next
                 Exit Sub
             End If
@@ -1886,18 +1886,18 @@ Imports System.IO
             'Try without even numbers until we get down to one
             RectOverlap = False
             For i = 0 To mMajorTicksXAxis - 1
-                Dim XTick As Integer = CType(mImageOrigin.X + (xkick * (i)), Integer)
-                Dim YTick As Double = (MinLimit + (TickStep * i))
-                YTick = Math.Round(YTick, digits)
-                LabelSize = g.MeasureString(YTick.ToString, mLabelFont)
+                Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (i)), Integer)
+                Dim TickValue As Double = (MinLimit + (TickStep * i))
+                TickValue = Math.Round(TickValue, digits)
+                LabelSize = g.MeasureString(TickValue.ToString, mLabelFont)
                 Dim AxisLabelSize As Size = LabelSize.ToSize
-                PointYAxis.X = CType(XTick - AxisLabelSize.Width / 2, Integer)
+                PointXAxis.X = CType(XTick - AxisLabelSize.Width / 2, Integer)
                 If i = 0 Then
-                    BoundsRect = New Rectangle(PointYAxis.X, PointYAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
+                    BoundsRect = New Rectangle(PointXAxis.X, PointXAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
                 Else
                     'Check to see if we will bang into each other
                     LabelRect = BoundsRect
-                    BoundsRect = New Rectangle(PointYAxis.X, PointYAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
+                    BoundsRect = New Rectangle(PointXAxis.X, PointXAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
                     RectOverlap = BoundsRect.IntersectsWith(LabelRect)
                 End If
                 If RectOverlap Then Exit For
@@ -1906,12 +1906,12 @@ Imports System.IO
             If Not RectOverlap Then
                 'If we can show all our labels, do so now, then exit
                 For i = 0 To mMajorTicksXAxis - 1
-                    Dim XTick As Integer = CType(mImageOrigin.X + (xkick * (i)), Integer)
-                    Dim YTick As Double = (MinLimit + (TickStep * i))
-                    YTick = Math.Round(YTick, digits)
-                    LabelSize = g.MeasureString(YTick.ToString, mLabelFont)
+                    Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (i)), Integer)
+                    Dim TickValue As Double = (MinLimit + (TickStep * i))
+                    TickValue = Math.Round(TickValue, digits)
+                    LabelSize = g.MeasureString(TickValue.ToString, mLabelFont)
                     Dim AxisLabelSize As Size = LabelSize.ToSize
-                    g.DrawString(YTick.ToString, mLabelFont, BlackBrush, CType(XTick - AxisLabelSize.Width / 2, Integer), CType(PointYAxis.Y, Single))
+                    g.DrawString(TickValue.ToString, mLabelFont, LabelBrush, CType(XTick - AxisLabelSize.Width / 2, Integer), CType(PointXAxis.Y, Single))
                 Next
                 Exit Sub
             End If
@@ -1921,19 +1921,19 @@ Imports System.IO
             'Now try every other one, then 1 out of 8, etc.
             For i = 1 To CType(Math.Ceiling(Math.Sqrt(mMajorTicksXAxis)), Integer)
                 For j = 0 To mMajorTicksXAxis - 1 Step i
-                    Dim XTick As Integer = CType(mImageOrigin.X + (xkick * (j)), Integer)
-                    Dim YTick As Double = (MinLimit + (TickStep * j))
-                    YTick = Math.Round(YTick, digits)
-                    LabelSize = g.MeasureString(YTick.ToString, mLabelFont)
+                    Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (j)), Integer)
+                    Dim TickValue As Double = (MinLimit + (TickStep * j))
+                    TickValue = Math.Round(TickValue, digits)
+                    LabelSize = g.MeasureString(TickValue.ToString, mLabelFont)
                     Dim AxisLabelSize As Size = LabelSize.ToSize
-                    PointYAxis.X = CType(XTick - AxisLabelSize.Width / 2, Integer)
+                    PointXAxis.X = CType(XTick - AxisLabelSize.Width / 2, Integer)
                     RectOverlap = False
                     If j = 0 Then
-                        BoundsRect = New Rectangle(PointYAxis.X, PointYAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
+                        BoundsRect = New Rectangle(PointXAxis.X, PointXAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
                     Else
                         'Check to see if we will bang into each other
                         LabelRect = BoundsRect
-                        BoundsRect = New Rectangle(PointYAxis.X, PointYAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
+                        BoundsRect = New Rectangle(PointXAxis.X, PointXAxis.Y, AxisLabelSize.Width, AxisLabelSize.Height)
                         RectOverlap = BoundsRect.IntersectsWith(LabelRect)
                     End If
                     If RectOverlap Then Exit For
@@ -1945,7 +1945,7 @@ Imports System.IO
             If Not RectOverlap Then
                 'If we can show all our labels, do so now, then exit
                 Dim StartStep, EndStep, IncrementStep, XTick As Integer
-                Dim YTick As Double
+                Dim TickValue As Double
                 ' The drawing step is 2 to the power i - 1, giving steps 1, 2 and 4 for i = 1, 2
                 ' and 3. If every tested step overlapped, this block is skipped and no labels are
                 ' drawn.
@@ -1953,12 +1953,12 @@ Imports System.IO
                 StartStep = 0
                 EndStep = mMajorTicksXAxis - 1
                 For j = StartStep To EndStep Step IncrementStep
-                    XTick = CType(mImageOrigin.X + (xkick * (j)), Integer)
-                    YTick = (MinLimit + (TickStep * j))
-                    YTick = Math.Round(YTick, digits)
-                    LabelSize = g.MeasureString(YTick.ToString, mLabelFont)
+                    XTick = CType(mImageOrigin.X + (XTickSpacing * (j)), Integer)
+                    TickValue = (MinLimit + (TickStep * j))
+                    TickValue = Math.Round(TickValue, digits)
+                    LabelSize = g.MeasureString(TickValue.ToString, mLabelFont)
                     Dim AxisLabelSize As Size = LabelSize.ToSize
-                    g.DrawString(YTick.ToString, mLabelFont, BlackBrush, CType(XTick - AxisLabelSize.Width / 2, Integer), CType(PointYAxis.Y, Single))
+                    g.DrawString(TickValue.ToString, mLabelFont, LabelBrush, CType(XTick - AxisLabelSize.Width / 2, Integer), CType(PointXAxis.Y, Single))
                 Next
                 Exit Sub
             End If
@@ -1971,7 +1971,7 @@ Imports System.IO
     ''' month and day; over 2 the weekday and hour. Otherwise it gives hour and minutes. am/pm is
     ''' lower-cased, and month and day names follow the current culture.
     ''' </summary>
-    Private Function DrawXAxisLabels(ByVal LabelDate As DateTime) As String
+    Private Function XAxisDateLabelText(ByVal LabelDate As DateTime) As String
         'Build the text of a date label on the X axis
         'We don't draw them...we return the string.
         Dim LabelText As String
@@ -2003,7 +2003,7 @@ Imports System.IO
         Dim AxisStep As Long
         Dim MinLimit As Long
         Dim BoundsRect, LabelRect As New Rectangle
-        Dim BlackBrush As SolidBrush = New SolidBrush(mAxisColor)
+        Dim LabelBrush As SolidBrush = New SolidBrush(mAxisColor)
         Dim LabelSize As SizeF
 
         If Not mLowerXBound.GetType Is GetType(DateTime) Then
@@ -2016,16 +2016,16 @@ Imports System.IO
         MinLimit = Convert.ToDateTime(mLowerXBound).Ticks
         ' The pixel step is rounded to whole pixels while tick times use the exact Double step:
         ' 308 / 3 = 102.67 becomes 103.
-        Dim Xkick As Integer = CType(mImageWidthAfterOrigin / (mMajorTicksXAxis - 1), Integer)
+        Dim XTickSpacing As Integer = CType(mImageWidthAfterOrigin / (mMajorTicksXAxis - 1), Integer)
         Dim dblXstep As Double = CType(AxisStep / (mMajorTicksXAxis - 1), Double)
 
 
         For i = 0 To mMajorTicksXAxis - 1
-            Dim XTick As Integer = CType(mImageOrigin.X + (Xkick * (i)), Integer)
+            Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (i)), Integer)
             ' Tick time is the lower bound in ticks plus i steps, converted back to Long ticks for
             ' the label.
-            Dim YTick As New Date(CType(MinLimit + (dblXstep * i), Long))
-            LabelSize = g.MeasureString(DrawXAxisLabels(YTick), mLabelFont)
+            Dim TickValue As New Date(CType(MinLimit + (dblXstep * i), Long))
+            LabelSize = g.MeasureString(XAxisDateLabelText(TickValue), mLabelFont)
             Dim AxisLabelSize As Size = LabelSize.ToSize
             PointXAxis.X = CType(XTick - AxisLabelSize.Width / 2, Integer)
 
@@ -2042,11 +2042,11 @@ Imports System.IO
         If Not RectOverlap Then
             'If we can show all our labels, do so now, then exit
             For i = 0 To mMajorTicksXAxis - 1
-                Dim XTick As Integer = CType(mImageOrigin.X + (Xkick * (i)), Integer)
-                Dim YTick As New Date(CType(MinLimit + (dblXstep * i), Long))
-                LabelSize = g.MeasureString(DrawXAxisLabels(YTick), mLabelFont)
+                Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (i)), Integer)
+                Dim TickValue As New Date(CType(MinLimit + (dblXstep * i), Long))
+                LabelSize = g.MeasureString(XAxisDateLabelText(TickValue), mLabelFont)
                 Dim AxisLabelSize As Size = LabelSize.ToSize
-                g.DrawString(DrawXAxisLabels(YTick), mLabelFont, BlackBrush, CType(XTick - AxisLabelSize.Width / 2, Integer), CType(PointXAxis.Y, Single))
+                g.DrawString(XAxisDateLabelText(TickValue), mLabelFont, LabelBrush, CType(XTick - AxisLabelSize.Width / 2, Integer), CType(PointXAxis.Y, Single))
             Next
             Exit Sub
         End If
@@ -2055,9 +2055,9 @@ Imports System.IO
         RectOverlap = False
         For i = 1 To CType(Math.Ceiling(Math.Sqrt(mMajorTicksXAxis)), Integer)
             For j = 0 To mMajorTicksXAxis - 1 Step i
-                Dim XTick As Integer = CType(mImageOrigin.X + (Xkick * (j)), Integer)
-                Dim YTick As New Date(CType(MinLimit + (dblXstep * j), Long))
-                LabelSize = g.MeasureString(DrawXAxisLabels(YTick), mLabelFont)
+                Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (j)), Integer)
+                Dim TickValue As New Date(CType(MinLimit + (dblXstep * j), Long))
+                LabelSize = g.MeasureString(XAxisDateLabelText(TickValue), mLabelFont)
                 Dim AxisLabelSize As Size = LabelSize.ToSize
                 PointXAxis.X = CType(XTick - AxisLabelSize.Width / 2, Integer)
                 RectOverlap = False
@@ -2084,11 +2084,11 @@ Imports System.IO
             StartStep = 0
             EndStep = mMajorTicksXAxis - 1
             For j = StartStep To EndStep Step IncrementStep
-                Dim XTick As Integer = CType(mImageOrigin.X + (Xkick * (j)), Integer)
-                Dim YTick As New Date(CType(MinLimit + (dblXstep * j), Long))
-                LabelSize = g.MeasureString(DrawXAxisLabels(YTick), mLabelFont)
+                Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (j)), Integer)
+                Dim TickValue As New Date(CType(MinLimit + (dblXstep * j), Long))
+                LabelSize = g.MeasureString(XAxisDateLabelText(TickValue), mLabelFont)
                 Dim AxisLabelSize As Size = LabelSize.ToSize
-                g.DrawString(DrawXAxisLabels(YTick), mLabelFont, BlackBrush, CType(XTick - AxisLabelSize.Width / 2, Integer), CType(PointXAxis.Y, Single))
+                g.DrawString(XAxisDateLabelText(TickValue), mLabelFont, LabelBrush, CType(XTick - AxisLabelSize.Width / 2, Integer), CType(PointXAxis.Y, Single))
             Next
             Exit Sub
         End If
@@ -2132,11 +2132,11 @@ Imports System.IO
     ''' </summary>
     Private Sub AddPoint(ByVal SetNum As Integer, ByVal X As Double, ByVal Y As Double)
         Dim SetUpper As Integer
-        Dim FirstPoint As New SetPoint
+        Dim NewPoint As New SetPoint
         Dim FirstPointSet(0) As SetPoint
         Dim TmpPoint As New PointF(Convert.ToSingle(X), Convert.ToSingle(Y))
-        FirstPoint.Value = TmpPoint
-        FirstPoint.ValueIsDate = False
+        NewPoint.Value = TmpPoint
+        NewPoint.ValueIsDate = False
         ' A set with no points starts from a one-element array; otherwise the array grows by one.
         ' Either way SetUpper ends as the new length and the last slot takes the point.
         If Sets(SetNum).Points Is Nothing Then
@@ -2147,7 +2147,7 @@ Imports System.IO
             ReDim Preserve Sets(SetNum).Points(SetUpper)
             SetUpper = Sets(SetNum).Points.GetLength(0)
         End If
-        Sets(SetNum).Points(SetUpper - 1) = FirstPoint
+        Sets(SetNum).Points(SetUpper - 1) = NewPoint
         'will help us to automatically scale
         'Set our maximums and minimums if we are using automatic
         If mUseAutoSize Then
@@ -2155,10 +2155,10 @@ Imports System.IO
             ' significant digits survive, so 1234567.89 is kept as roughly 1234568. The Double
             ' start values convert to Single infinities, so the first point still replaces them.
             ' After that the bound objects hold a boxed Single, not a Double.
-            mLowerXBound = Math.Min(FirstPoint.Value.X, Convert.ToSingle(mLowerXBound))
-            mHigherXBound = Math.Max(FirstPoint.Value.X, Convert.ToSingle(mHigherXBound))
-            mLowerYBound = Math.Min(CType(FirstPoint.Value.Y, Double), mLowerYBound)
-            mHigherYBound = Math.Max(CType(FirstPoint.Value.Y, Double), mHigherYBound)
+            mLowerXBound = Math.Min(NewPoint.Value.X, Convert.ToSingle(mLowerXBound))
+            mHigherXBound = Math.Max(NewPoint.Value.X, Convert.ToSingle(mHigherXBound))
+            mLowerYBound = Math.Min(CType(NewPoint.Value.Y, Double), mLowerYBound)
+            mHigherYBound = Math.Max(CType(NewPoint.Value.Y, Double), mHigherYBound)
         End If
     End Sub
     ''' <summary>
@@ -2166,12 +2166,12 @@ Imports System.IO
     ''' </summary>
     Private Sub AddPoint(ByVal SetNum As Integer, ByVal DtX As DateTime, ByVal Y As Double)
         Dim SetUpper As Integer
-        Dim FirstPoint As New SetPoint
+        Dim NewPoint As New SetPoint
         Dim FirstPointSet(0) As SetPoint
         Dim TmpPoint As New PointF(0, Convert.ToSingle(Y))
-        FirstPoint.Value = TmpPoint
-        FirstPoint.ValueDate = DtX
-        FirstPoint.ValueIsDate = True
+        NewPoint.Value = TmpPoint
+        NewPoint.ValueDate = DtX
+        NewPoint.ValueIsDate = True
         If Sets(SetNum).Points Is Nothing Then
             Sets(SetNum).Points = FirstPointSet
             SetUpper = Sets(SetNum).Points.GetLength(0)
@@ -2181,7 +2181,7 @@ Imports System.IO
             SetUpper = Sets(SetNum).Points.GetLength(0)
         End If
 
-        Sets(SetNum).Points(SetUpper - 1) = FirstPoint
+        Sets(SetNum).Points(SetUpper - 1) = NewPoint
 
         'Set our maximums and minimums if we are using automatic bounds
         If mUseAutoSize Then
@@ -2193,8 +2193,8 @@ Imports System.IO
             dt = Convert.ToDateTime(mHigherXBound)
             XLo = dt.Ticks
             mHigherXBound = New DateTime(Math.Max(DtX.Ticks, XLo))
-            mLowerYBound = Math.Min(FirstPoint.Value.Y, mLowerYBound)
-            mHigherYBound = Math.Max(FirstPoint.Value.Y, mHigherYBound)
+            mLowerYBound = Math.Min(NewPoint.Value.Y, mLowerYBound)
+            mHigherYBound = Math.Max(NewPoint.Value.Y, mHigherYBound)
         End If
     End Sub
     ''' <summary>

@@ -89,7 +89,7 @@ Partial Public Class LineGraph
         ' X labels go at row origin + 2 * MaxLabelHeight. mAxisBuffer \ 2 + 1 = 3 puts them at
         ' row 256, below the ticks that end at 254; 20 high, they end above the X caption at 278.
         ' Each routine returns at once for the other kind of X axis.
-        DrawYAxisLabels(mAxisBuffer \ 2 + 1)
+        DrawXAxisLabelsNumeric(mAxisBuffer \ 2 + 1)
         DrawXAxisLabelsDate(mAxisBuffer \ 2 + 1)
     End Sub
     ''' <summary>
