@@ -900,9 +900,7 @@ Imports System.IO
         ' No anti-aliasing, so markers and lines land on whole pixels.
         g.SmoothingMode = Drawing2D.SmoothingMode.None
 
-        Dim nullfont As Font = Nothing
-
-        If mCaptionFont Is nullfont Then
+        If mCaptionFont Is Nothing Then
             'Set default and make any changes appropriate if use our default
             'sets the defaults.
             If mUseProportionalFont Then
@@ -1056,8 +1054,7 @@ Imports System.IO
         g.CompositingMode = Drawing2D.CompositingMode.SourceOver
         g.SmoothingMode = Drawing2D.SmoothingMode.None
 
-        Dim nullFont As Font = Nothing
-        If mCaptionFont Is nullFont Then
+        If mCaptionFont Is Nothing Then
             'Set default and make any changes appropriate if use our default
             'sets the defaults.
             If mUseProportionalFont Then
@@ -1202,8 +1199,7 @@ Imports System.IO
         g.CompositingMode = Drawing2D.CompositingMode.SourceOver
         g.SmoothingMode = Drawing2D.SmoothingMode.None
 
-        Dim nullFont As Font = Nothing
-        If mCaptionFont Is nullFont Then
+        If mCaptionFont Is Nothing Then
             'Set default and make any changes appropriate if use our default
             'sets the defaults.
             If mUseProportionalFont Then
@@ -1330,7 +1326,7 @@ Imports System.IO
         'pick from numbers 
         'Figure out how much is taken up by our Y labels
         If mMajorTicksYAxis = 0 Then
-            mImageOrigin.X = CType(LabelSize.Height + 6, Integer)
+            mImageOrigin.X = LabelSize.Height + 6
         Else
             stepsize = (mHigherYBound - mLowerYBound)
             Dim digits As Integer = YAxisLabelDigits(stepsize)
@@ -1347,7 +1343,7 @@ Imports System.IO
             LabelSize = g.MeasureString(mYAxisCaption, mCaptionFont).ToSize
             ' Widest label 30, rotated caption height 14 and xyBuffer 8 give origin X = 30 + 14 +
             ' 16 = 60.
-            mImageOrigin.X = CType(XLabelSpace + LabelSize.Height + (xyBuffer * 2), Integer)
+            mImageOrigin.X = XLabelSpace + LabelSize.Height + (xyBuffer * 2)
         End If
 
 
@@ -1379,7 +1375,7 @@ Imports System.IO
         ' This simplifies to TitleSize.Height + 2 * xyBuffer - mImageOrigin.Y, which is negative
         ' whenever the origin sits below the title band. The point, line and clip code depend on
         ' that sign, so keep it negative if this is rewritten.
-        mImageHeightAfterOrigin = CType(mImageHeight - (mImageHeight - (TitleSize.Height + xyBuffer * 2)) - mImageOrigin.Y, Integer)
+        mImageHeightAfterOrigin = mImageHeight - (mImageHeight - (TitleSize.Height + xyBuffer * 2)) - mImageOrigin.Y
     End Sub
     ''' <summary>
     ''' Draws markers for every set whose style is not None. They are clipped to the plot area,
@@ -1815,7 +1811,7 @@ Imports System.IO
             Exit Sub
         Else
             'Step down if our labels are too big to fit on the plot area
-            PointXAxis.Y = CType(mImageOrigin.Y + MaxLabelHeight * 2, Integer)
+            PointXAxis.Y = mImageOrigin.Y + MaxLabelHeight * 2
 
             AxisStep = MaxLimit - MinLimit
             Dim digits As Integer
@@ -2010,18 +2006,18 @@ Imports System.IO
             Exit Sub
         End If
         'Step down if our labels are too big to fit on the plot area
-        PointXAxis.Y = CType(mImageOrigin.Y + MaxLabelHeight * 2, Integer)
+        PointXAxis.Y = mImageOrigin.Y + MaxLabelHeight * 2
 
         AxisStep = Convert.ToDateTime(mHigherXBound).Ticks - Convert.ToDateTime(mLowerXBound).Ticks
         MinLimit = Convert.ToDateTime(mLowerXBound).Ticks
         ' The pixel step is rounded to whole pixels while tick times use the exact Double step:
         ' 308 / 3 = 102.67 becomes 103.
         Dim XTickSpacing As Integer = CType(mImageWidthAfterOrigin / (mMajorTicksXAxis - 1), Integer)
-        Dim dblXstep As Double = CType(AxisStep / (mMajorTicksXAxis - 1), Double)
+        Dim dblXstep As Double = AxisStep / (mMajorTicksXAxis - 1)
 
 
         For i = 0 To mMajorTicksXAxis - 1
-            Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (i)), Integer)
+            Dim XTick As Integer = mImageOrigin.X + (XTickSpacing * (i))
             ' Tick time is the lower bound in ticks plus i steps, converted back to Long ticks for
             ' the label.
             Dim TickValue As New Date(CType(MinLimit + (dblXstep * i), Long))
@@ -2042,7 +2038,7 @@ Imports System.IO
         If Not RectOverlap Then
             'If we can show all our labels, do so now, then exit
             For i = 0 To mMajorTicksXAxis - 1
-                Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (i)), Integer)
+                Dim XTick As Integer = mImageOrigin.X + (XTickSpacing * (i))
                 Dim TickValue As New Date(CType(MinLimit + (dblXstep * i), Long))
                 LabelSize = g.MeasureString(XAxisDateLabelText(TickValue), mLabelFont)
                 Dim AxisLabelSize As Size = LabelSize.ToSize
@@ -2055,7 +2051,7 @@ Imports System.IO
         RectOverlap = False
         For i = 1 To CType(Math.Ceiling(Math.Sqrt(mMajorTicksXAxis)), Integer)
             For j = 0 To mMajorTicksXAxis - 1 Step i
-                Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (j)), Integer)
+                Dim XTick As Integer = mImageOrigin.X + (XTickSpacing * (j))
                 Dim TickValue As New Date(CType(MinLimit + (dblXstep * j), Long))
                 LabelSize = g.MeasureString(XAxisDateLabelText(TickValue), mLabelFont)
                 Dim AxisLabelSize As Size = LabelSize.ToSize
@@ -2084,7 +2080,7 @@ Imports System.IO
             StartStep = 0
             EndStep = mMajorTicksXAxis - 1
             For j = StartStep To EndStep Step IncrementStep
-                Dim XTick As Integer = CType(mImageOrigin.X + (XTickSpacing * (j)), Integer)
+                Dim XTick As Integer = mImageOrigin.X + (XTickSpacing * (j))
                 Dim TickValue As New Date(CType(MinLimit + (dblXstep * j), Long))
                 LabelSize = g.MeasureString(XAxisDateLabelText(TickValue), mLabelFont)
                 Dim AxisLabelSize As Size = LabelSize.ToSize
@@ -2134,8 +2130,7 @@ Imports System.IO
         Dim SetUpper As Integer
         Dim NewPoint As New SetPoint
         Dim FirstPointSet(0) As SetPoint
-        Dim TmpPoint As New PointF(Convert.ToSingle(X), Convert.ToSingle(Y))
-        NewPoint.Value = TmpPoint
+        NewPoint.Value = New PointF(Convert.ToSingle(X), Convert.ToSingle(Y))
         NewPoint.ValueIsDate = False
         ' A set with no points starts from a one-element array; otherwise the array grows by one.
         ' Either way SetUpper ends as the new length and the last slot takes the point.
@@ -2157,8 +2152,8 @@ Imports System.IO
             ' After that the bound objects hold a boxed Single, not a Double.
             mLowerXBound = Math.Min(NewPoint.Value.X, Convert.ToSingle(mLowerXBound))
             mHigherXBound = Math.Max(NewPoint.Value.X, Convert.ToSingle(mHigherXBound))
-            mLowerYBound = Math.Min(CType(NewPoint.Value.Y, Double), mLowerYBound)
-            mHigherYBound = Math.Max(CType(NewPoint.Value.Y, Double), mHigherYBound)
+            mLowerYBound = Math.Min(NewPoint.Value.Y, mLowerYBound)
+            mHigherYBound = Math.Max(NewPoint.Value.Y, mHigherYBound)
         End If
     End Sub
     ''' <summary>
@@ -2168,8 +2163,7 @@ Imports System.IO
         Dim SetUpper As Integer
         Dim NewPoint As New SetPoint
         Dim FirstPointSet(0) As SetPoint
-        Dim TmpPoint As New PointF(0, Convert.ToSingle(Y))
-        NewPoint.Value = TmpPoint
+        NewPoint.Value = New PointF(0, Convert.ToSingle(Y))
         NewPoint.ValueDate = DtX
         NewPoint.ValueIsDate = True
         If Sets(SetNum).Points Is Nothing Then
@@ -2187,12 +2181,8 @@ Imports System.IO
         If mUseAutoSize Then
             ' The date-axis setup switches the bounds to DateTime.MaxValue and MinValue, so the
             ' first date replaces both.
-            Dim dt As DateTime = Convert.ToDateTime(mLowerXBound)
-            Dim XLo As Long = dt.Ticks
-            mLowerXBound = New DateTime(Math.Min(DtX.Ticks, XLo))
-            dt = Convert.ToDateTime(mHigherXBound)
-            XLo = dt.Ticks
-            mHigherXBound = New DateTime(Math.Max(DtX.Ticks, XLo))
+            mLowerXBound = New DateTime(Math.Min(DtX.Ticks, Convert.ToDateTime(mLowerXBound).Ticks))
+            mHigherXBound = New DateTime(Math.Max(DtX.Ticks, Convert.ToDateTime(mHigherXBound).Ticks))
             mLowerYBound = Math.Min(NewPoint.Value.Y, mLowerYBound)
             mHigherYBound = Math.Max(NewPoint.Value.Y, mHigherYBound)
         End If
